@@ -135,5 +135,7 @@ Public Class Form1Tests
         Assert.False(File.Exists(mstrOrderFile))
         Browse(frm, CsvFile("2026-12-16,SND,RCV,B1,S1,I1,D1,REG,INV-9,ORD-7,100,20,20,120", "1,Apple,A-1,G1,2.50,4,10,20,2"))
         Assert.Empty(MakeOrder(frm))
+        ' The file was read this time: the output was opened before the short line failed.
+        Assert.True(File.Exists(mstrOrderFile))
     End Sub
 End Class
