@@ -239,10 +239,11 @@ Public Class Form1
             objWriter.WriteEndElement()
             'end xml document
             objWriter.WriteEndDocument()
-            ' This runs only if every line was written. Any exception goes to the empty Catch and
-            ' skips the message.
+            ' This runs only if every line was written. Any exception skips it and shows its own
+            ' message instead.
             MsgBox("Ok")
         Catch ex As Exception
+            MsgBox(ex.Message)
         Finally
             ' Closing the writer flushes what was written to the file. The writer is closed before
             ' the reader.

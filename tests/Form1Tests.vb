@@ -74,9 +74,16 @@ Public Class Form1Tests
                          End Sub)
     End Function
 
-    ' Clicks "Tee tellimuse fail"; returns the titles of the message boxes it showed, each answered OK.
+    ' Clicks "Tee tellimuse fail"; returns the texts of the message boxes it showed, each answered OK.
+    ' Mono draws a message box's text itself and keeps it in the field msgbox_text.
     Private Shared Function MakeOrder(ByVal frm As Form1) As List(Of String)
-        Return Answering(Sub() CType(frm.Controls("ButtonMakeOrder"), Button).PerformClick(), Sub(box) ClickButton(box, "OK"))
+        Dim texts As New List(Of String)
+        Answering(Sub() CType(frm.Controls("ButtonMakeOrder"), Button).PerformClick(),
+                  Sub(box)
+                      texts.Add(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                      ClickButton(box, "OK")
+                  End Sub)
+        Return texts
     End Function
 
     Private Function CsvFile(ByVal ParamArray strLines() As String) As String
@@ -112,7 +119,7 @@ Public Class Form1Tests
         Browse(frm, CsvFile("2026-12-16 10:30,SND,RCV,B1,S1,I1,D1,REG,INV-9,ORD-7,100,20,21,121",
                             "1,Apple,A-1,G1,2.50,4,10,20,2,12",
                             "2,Pear,P-2,G2,3.00,5,15,20,3,18"))
-        Assert.Single(MakeOrder(frm))
+        Assert.Equal({"Ok"}, MakeOrder(frm))
         Dim doc As New XmlDocument()
         doc.LoadXml(File.ReadAllText(mstrOrderFile))
         ' The texts of an element's descendants, in document order.
@@ -129,12 +136,12 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub MakeOrderShowsNoOkOnErrors()
+    Public Sub MakeOrderShowsTheErrorInsteadOfOk()
         Dim frm As Form1 = ShownForm1()
-        Assert.Empty(MakeOrder(frm))
+        Assert.NotEqual("Ok", Assert.Single(MakeOrder(frm)))
         Assert.False(File.Exists(mstrOrderFile))
         Browse(frm, CsvFile("2026-12-16,SND,RCV,B1,S1,I1,D1,REG,INV-9,ORD-7,100,20,20,120", "1,Apple,A-1,G1,2.50,4,10,20,2"))
-        Assert.Empty(MakeOrder(frm))
+        Assert.NotEqual("Ok", Assert.Single(MakeOrder(frm)))
         ' The file was read this time: the output was opened before the short line failed.
         Assert.True(File.Exists(mstrOrderFile))
     End Sub
